@@ -3,10 +3,15 @@ Public Class ShuffleCipher
     Friend fill As String
     Friend shaker(0, 0) As String
     Friend table() As String = New String() {"t", "D", "e", "h", "S", "B", "w", "Q", "s", "Z", "T", "o", "P", "l", _
-     "p", "f", "q", "a", "n", "x", "r", "y", "i", "l", "z", "d", "C", "W", "R", "A", "b", "O", "u", "U", "j", "n", _
-     "m", "F", "H", "v", "Y", "j", "m", "i", "X", "k", "g", "V", "E", "c", "k", "G"}
+     "p", "f", "q", "a", "n", "x", "r", "y", "i", "L", "z", "d", "C", "W", "R", "A", "b", "O", "u", "U", "j", "N", _
+     "m", "F", "H", "v", "Y", "J", "M", "I", "X", "k", "g", "V", "E", "c", "K", "G", _
+     "0", "1", "2", "3", "4", "5", "6", "7", "8", "9", "+"}
     Friend _currentChar, tmptxt As String
 
+    Shared Sub New()
+        'Asc and Chr need the ANSI code pages, which .NET has only once this provider is registered
+        System.Text.Encoding.RegisterProvider(System.Text.CodePagesEncodingProvider.Instance)
+    End Sub
 
     Function Coding(ByVal text As String) As String
         _textLength = Len(text)
