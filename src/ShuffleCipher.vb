@@ -14,7 +14,8 @@ Public Class ShuffleCipher
     End Sub
 
     Function Coding(ByVal text As String) As String
-        _textLength = Len(text)
+        'a Short holds no longer length; anything over 62 is refused below
+        _textLength = Math.Min(Len(text), 63)
         fill = ""
         If _textLength = 0 Then Return "exception 0-len"
         If _textLength > 62 Then Return "exception overlen"
@@ -77,6 +78,7 @@ Filled:
         If text = "" Then Return "exception 0-len"
 
         _rowCount = Array.IndexOf(table, Mid(text, 1, 1))
+        If _rowCount < 1 Then Return "exception wcode"
         text = Mid(text, 2)
         _columnCount = Len(text) / _rowCount
         ReDim shaker(_rowCount - 1, _columnCount - 1)

@@ -30,6 +30,7 @@ Public Class ShuffleCipherTests
         Assert.Equal("exception 0-len", cipher.Coding(""))
         Assert.Equal("exception 0-len", cipher.Decoding(""))
         Assert.Equal("exception overlen", cipher.Coding(New String("a"c, 63)))
+        Assert.Equal("exception overlen", cipher.Coding(New String("a"c, 40000)))
         Assert.Equal("exception wcode", cipher.Decoding("e#hGx"))
     End Sub
 End Class
