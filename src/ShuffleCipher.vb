@@ -6,7 +6,7 @@ Public Class ShuffleCipher
      "p", "f", "q", "a", "n", "x", "r", "y", "i", "L", "z", "d", "C", "W", "R", "A", "b", "O", "u", "U", "j", "N", _
      "m", "F", "H", "v", "Y", "J", "M", "I", "X", "k", "g", "V", "E", "c", "K", "G", _
      "0", "1", "2", "3", "4", "5", "6", "7", "8", "9", "+"}
-    Friend _currentChar, tmptxt As String
+    Friend _currentChar, shiftedText As String
 
     Shared Sub New()
         'Asc and Chr need the ANSI code pages, which .NET has only once this provider is registered
@@ -33,12 +33,12 @@ Fillency:
         GoTo Fillency
 Filled:
         'shift characters
-        tmptxt = ""
+        shiftedText = ""
         For Each _currentChar In text
-            tmptxt = tmptxt & Chr(Asc(_currentChar) - 1)
+            shiftedText = shiftedText & Chr(Asc(_currentChar) - 1)
         Next
-        text = tmptxt
-        tmptxt = ""
+        text = shiftedText
+        shiftedText = ""
         'matrix calculate
         If _textLength <= 23 Then
             _rowCount = Rnd() * 9 + 2
@@ -95,9 +95,9 @@ Filled:
         Next
         Try
             _textLength = Array.IndexOf(table, Mid(text, 1, 1))
-            tmptxt = Mid(text, 2, _textLength)
+            shiftedText = Mid(text, 2, _textLength)
             text = ""
-            For Each _currentChar In tmptxt
+            For Each _currentChar In shiftedText
                 text = text & Chr(Asc(_currentChar) + 1)
             Next
             Return text
