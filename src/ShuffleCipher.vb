@@ -23,14 +23,14 @@ Public Class ShuffleCipher
         'fill message
         Randomize()
         _row = 1
-Fillency:
+Filling:
         _column = Rnd() * 122 + 48
         If (_column >= 48 And _column <= 57) Or (_column >= 65 And _column <= 90) Or (_column >= 97 And _column <= 122) Then
             fill = fill & Chr(_column)
             _row += 1
             If _row > 64 Then GoTo Filled
         End If
-        GoTo Fillency
+        GoTo Filling
 Filled:
         'shift characters
         shiftedText = ""
