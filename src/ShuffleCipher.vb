@@ -1,5 +1,5 @@
 Public Class ShuffleCipher
-    Friend _row As Short, _column As Short, _rowCount As Short, _textLength As Short, _spare As Short, _columnCount As Short
+    Friend _row As Short, _column As Short, _rowCount As Short, _textLength As Short, _columnCount As Short
     Friend fill As String
     Friend shaker(0, 0) As String
     Friend table() As String = New String() {"t", "D", "e", "h", "S", "B", "w", "Q", "s", "Z", "T", "o", "P", "l", _
